@@ -389,7 +389,7 @@ EndRoutine:
             ByVal e As System.Windows.Forms.DragEventArgs) _
             Handles txtFolderCheck.DragDrop
         'PreProcess
-        Dim att As FileAttributes = File.GetAttributes("C:\")
+        Dim att As FileAttributes = FileAttributes.Normal
         ' A file drop delivers an array of full paths. Only one dropped folder is accepted. More
         ' than one item, or a single file, is refused with a message and the text box keeps its
         ' value.
@@ -445,7 +445,7 @@ EndRoutine:
             ByVal e As System.Windows.Forms.DragEventArgs) _
             Handles txtFolderFrom.DragDrop
         'PreProcess
-        Dim att As FileAttributes = File.GetAttributes("C:\")
+        Dim att As FileAttributes = FileAttributes.Normal
         ' Same rules as txtFolderCheck_DragDrop: one folder only.
         Dim aryPath() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
         Dim strMsg As String = ""
@@ -497,7 +497,7 @@ EndRoutine:
             ByVal e As System.Windows.Forms.DragEventArgs) _
             Handles txtFolderTo.DragDrop
         'PreProcess
-        Dim att As FileAttributes = File.GetAttributes("C:\")
+        Dim att As FileAttributes = FileAttributes.Normal
         ' Same rules as txtFolderCheck_DragDrop: one folder only.
         Dim aryPath() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
         Dim strMsg As String = ""
