@@ -106,6 +106,7 @@ Public Class frmMain
         ' Creates the mail settings template on each start if it is missing, before any send can
         ' read it.
         Call Me.CreateFileMailSetting()
+        Call Me.LogDelete()
 
         Me.mbolAutoRun = False
         'パラメータ配列の取得
