@@ -12,11 +12,11 @@ Module basFile
     '-------------------------------------------------------------------------------
     '   ファイル情報の取得
     '   Args    :   strPathFile     (R  )   ファイル
-    '           :   bolMsg          (R  )   True    : 取得できないとき、メッセージを表示
+    '           :   bolReserve      (R  )   予約 (呼び出し元はすべて False)
     '           :   bolLocalTime    (R  )   True    : 日時はローカル時刻  False : UTC
     '-------------------------------------------------------------------------------
     Public Function pGetFileInfo(ByVal strPathFile As String,
-                                 ByVal bolMsg As Boolean,
+                                 ByVal bolReserve As Boolean,
                                  ByVal bolLocalTime As Boolean) As pinfFile
         Dim objInfo As FileInfo = Nothing
 
@@ -30,9 +30,6 @@ Module basFile
                 pGetFileInfo.DateCreate = objInfo.CreationTimeUtc
             End If
         Catch ex As Exception
-            If bolMsg = True Then
-                MessageBox.Show(ex.Message, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            End If
         End Try
     End Function
 
