@@ -357,7 +357,7 @@ EndRoutine:
 
             Else
                 'エラーは赤色
-                objTextBrush = Brushes.Red
+                CType(objTextBrush, SolidBrush).Color = Color.Red
                 e.Graphics.FillRectangle(Brushes.LightGray,
                                          New RectangleF(e.Bounds.X,
                                                         e.Bounds.Y,
@@ -378,6 +378,10 @@ EndRoutine:
 
         Catch ex As Exception
             'Catchの中身は未記入
+        Finally
+            If Not objTextBrush Is Nothing Then
+                objTextBrush.Dispose()
+            End If
         End Try
 
     End Sub
