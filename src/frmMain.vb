@@ -1182,6 +1182,8 @@ ExitSub:
                         strCheckFolderVal = "複写元"
                         strFolder = strCopyFolderFrom
                     Case Else
+                        strCheckFolderVal = "複写先"
+                        strFolder = strCopyFolderTo
                 End Select
                 pRetVal = basFile.pChk_Folder(strFolder)
                 If pRetVal = basComm.eRetCode.ok Then
