@@ -848,7 +848,7 @@ ExitSub:
         rinf.bolSSL = False
         ' These defaults stand for every key the file lacks. If the file is missing, they are
         ' returned unchanged and SendMail reports the empty ones as unset.
-        rinf.intPort = 564
+        rinf.intPort = 587
         rinf.strMailFrom = ""
         rinf.strMailTo = ""
 
