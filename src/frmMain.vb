@@ -834,7 +834,7 @@ ExitSub:
         Dim strFolder As String = Me.GetPathSetting
         Dim strFile As String = mFILE_MAIL_SETTING
         Dim strPathFileNm As String = basFile.pAdd_PathFileNet(strFolder, strFile)
-        Dim strErr As String = ""
+        Dim strReadValue As String = ""
         Dim intPos As Integer = 0
         Dim dblVal As Double = 0
         Dim strValName As String
@@ -861,17 +861,17 @@ ExitSub:
         Do
             ' As in GetSaveFormControlSetting, Nothing at end of file equals "" here, so Continue
             ' Do reaches the Loop While test and the read stops.
-            strErr = objReader.ReadLine()
-            If strErr = "" Then
+            strReadValue = objReader.ReadLine()
+            If strReadValue = "" Then
                 Continue Do
             End If
-            intPos = InStr(strErr, ":")
+            intPos = InStr(strReadValue, ":")
             If intPos > 0 Then
                 ' Same split rule as the control file: "MAIL_TO:a@x,b@x" gives the key "MAIL_TO:"
                 ' and the value "a@x,b@x". The value is not trimmed. Comment lines such as "#
                 ' Version     : ..." produce keys that match no case.
-                strValName = Mid(strErr, 1, intPos)
-                strValue = Mid(strErr, intPos + 1)
+                strValName = Mid(strReadValue, 1, intPos)
+                strValue = Mid(strReadValue, intPos + 1)
                 dblVal = basComm.pIn2Number(strValue)
                 bolVal = False
                 If UCase(strValue) = "TRUE" Then
@@ -915,7 +915,7 @@ ExitSub:
                 End Select
             End If
 
-        Loop While Not strErr Is Nothing
+        Loop While Not strReadValue Is Nothing
         objReader.Close()
 
     End Sub
