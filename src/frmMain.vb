@@ -906,8 +906,8 @@ ExitSub:
                     Case mMSG_SEND_MODE
                         ' SEND_MODE keeps only the value 1. Every other parsed number, including
                         ' 9, becomes 0, which means always send.
-                        If dblVal <> 1 Then
-                            dblVal = 0
+                        If dblVal <> mINT_MODE_EVENT Then
+                            dblVal = mINT_MODE_ALL
                         End If
                         rinf.intSendMode = CInt(dblVal)
                     Case Else
@@ -1060,7 +1060,7 @@ ExitSub:
             ' reported, so even incomplete settings produce no list entries and no mail.
             If intSendMode = mINT_MODE_NOT_FIND Then
                 'エラーではないので送信しない
-                Return 0
+                Return basComm.eRetCode.ok
             End If
         End If
         If strMsgErr.Length > 0 Then
