@@ -1028,7 +1028,7 @@ ExitSub:
         Dim strBodyAdd As String = ""
         Dim inf As minfMailSetting
         Dim aryErr() As String = Nothing    'エラーログ配列
-        Dim strClass As String = ""         'クラス名
+        Dim strErrLine As String = ""       'エラー行
 
 
         '-------------------------------------------------------------------------------
@@ -1070,11 +1070,11 @@ ExitSub:
             strMsgErr = mMSG_ERROR & "..Mail Setting"
             Call basCommForm.pAddListBoxItem(strMsgErr, Me.lstLog, False, False, True, False, False, False, True)
             For intCnt = 0 To aryErr.Length - 1
-                strClass = aryErr(intCnt).Trim
-                If strClass.Length = 0 Then
+                strErrLine = aryErr(intCnt).Trim
+                If strErrLine.Length = 0 Then
                     Continue For
                 End If
-                strMsgErr = "   " & strClass
+                strMsgErr = "   " & strErrLine
                 Call basCommForm.pAddListBoxItem(strMsgErr, Me.lstLog, False, False, True, False, False, False, True)
             Next
             ' Any missing setting stops here, with the entries listed and nothing sent.
