@@ -1162,7 +1162,7 @@ ExitSub:
         Dim dtsta As DateTime = Now
         Dim dtEnd As DateTime = Now
         Dim lngTime As Integer = 0
-        Dim dtePower As DateTime = Now
+        Dim dteStart As DateTime = Now
         Dim strSubject As String = ""
         Dim strBodyMail As String = ""
         Dim strHeader As String = basFile.pGetAppExeName()
@@ -1404,9 +1404,9 @@ ExitSub:
                 GoTo EndRoutine
             End If
 
-            ' dtePower holds the time the function started, so Start and End span the whole run.
+            ' dteStart holds the time the function started, so Start and End span the whole run.
             dtEnd = Now
-            strBodyMail &= vbCrLf & " Start : " & dtePower.ToString(mYMDHMS_VB)
+            strBodyMail &= vbCrLf & " Start : " & dteStart.ToString(mYMDHMS_VB)
             strBodyMail &= vbCrLf & " End   : " & dtEnd.ToString(mYMDHMS_VB)
             'Mailing
             Call Me.SendMail(strSubject,
